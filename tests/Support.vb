@@ -104,3 +104,13 @@ Public Class TestWebServer
         listener.Close()
     End Sub
 End Class
+
+Public Module Products
+    ''' <summary>
+    ''' What Application.ProductName gives inside the code of T's assembly: with no program of its
+    ''' own started, as in these tests, Mono names the product of the calling assembly.
+    ''' </summary>
+    Public Function ProductOf(T As Type) As String
+        Return CType(Attribute.GetCustomAttribute(T.Assembly, GetType(AssemblyProductAttribute)), AssemblyProductAttribute).Product
+    End Function
+End Module

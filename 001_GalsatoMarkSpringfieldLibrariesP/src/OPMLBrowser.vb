@@ -225,14 +225,19 @@ Public Class OPMLBrowser
                     ' last match. StartPath must not be Nothing.
                     If StartPath.Length > 0 Then
                         Dim roots As String() = StartPath.Split("\"c)
+                        Dim skipped As Boolean = False
                         For Each root As String In roots
-                            While xr.Read
+                            ' Skip leaves the reader on the next node already, which must be
+                            ' checked before reading on.
+                            While skipped OrElse xr.Read
+                                skipped = False
                                 If xr.NodeType = XmlNodeType.Element Then
                                     If xr.Name = "outline" Then
                                         If xr.GetAttribute("text") = root Then
                                             Exit While
                                         Else
                                             xr.Skip()
+                                            skipped = True
                                         End If
                                     End If
                                 End If

@@ -120,7 +120,7 @@ Namespace iTunesLib
         End Function
 
         Friend Shared Function AddToLibrary(ByVal FilePath As String) As Track
-            Dim newTrack As New Track With {.Name = Path.GetFileNameWithoutExtension(FilePath)}
+            Dim newTrack As New Track With {.Name = Path.GetFileNameWithoutExtension(FilePath.Replace("\"c, Path.DirectorySeparatorChar))}
             library.Items.Add(newTrack)
             Return newTrack
         End Function

@@ -6,7 +6,8 @@ Imports System.Threading
 
 ''' <summary>
 ''' Answers every message box that the code under test shows, with the first of its buttons named
-''' in Answers ("OK", "Cancel", "Yes", "No"; else its first button), and keeps their texts.
+''' in Answers ("OK", "Cancel", "Yes", "No"; else its first button), and keeps their texts. Other
+''' modal forms go to OnDialog.
 ''' </summary>
 Public NotInheritable Class MessageBoxes
     Implements IDisposable
@@ -21,9 +22,14 @@ Public NotInheritable Class MessageBoxes
         watch.Start()
     End Sub
 
+    ''' <summary>Called once for each other modal form that opens, e.g. to read and close it.</summary>
+    Public OnDialog As Action(Of Form)
+
     Private Sub Answer(sender As Object, e As EventArgs) Handles watch.Tick
         For Each box As Form In Application.OpenForms.Cast(Of Form).ToList
-            If box.GetType.Name = "MessageBoxForm" AndAlso answered.Add(box) Then
+            If box.GetType.Name <> "MessageBoxForm" Then
+                If box.Modal AndAlso box.Visible AndAlso OnDialog IsNot Nothing AndAlso answered.Add(box) Then OnDialog(box)
+            ElseIf answered.Add(box) Then
                 Shown.Add(CStr(box.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box)))
                 Dim buttons As List(Of Button) = box.Controls.OfType(Of Button).ToList
                 Dim choice As Button = answers.Select(Function(a) buttons.Find(Function(b) b.Text = a)).FirstOrDefault(Function(b) b IsNot Nothing)

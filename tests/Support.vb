@@ -40,6 +40,7 @@ Public NotInheritable Class MessageBoxes
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        watch.Stop()
         watch.Dispose()
     End Sub
 End Class

@@ -5,6 +5,7 @@ Imports iTunesLib
 ''' folder of the SharePodLib stand-in and the iTunes stand-in.
 ''' </summary>
 Public Class WizardTests
+    Implements IDisposable
 
     Private Shared ReadOnly First As New IPodDevice.Song With {
         .Id = 11, .Title = "First Song", .Album = "Album", .Artist = "Band", .Genre = "Rock", .Location = ":iPod_Control:Music:F00:AAAA.mp3",
@@ -14,8 +15,11 @@ Public Class WizardTests
     Private Shared ReadOnly Second As New IPodDevice.Song With {
         .Id = 12, .Title = "Second Song", .Album = "Album", .Artist = "Band", .Genre = "Rock", .Location = ":iPod_Control:Music:F01:BBBB.m4a"}
 
-    Private ReadOnly SongsFolder As String = Nothing
     Private wizard As StepByStep
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If wizard IsNot Nothing Then wizard.Close()
+    End Sub
 
     Private Shared Function MakeDevice(Folder As String) As String
         IPodDevice.Create(Folder, {First, Second}, {

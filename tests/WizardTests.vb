@@ -81,7 +81,7 @@ Public Class WizardTests
                 wizard.btnBeginCopy.PerformClick()
 
                 Assert.True(wizard.pnlStep12.Visible)
-                Assert.Equal({"Before copying, turn off automatic syncing in iTunes as the steps in this window show, so that iTunes does not change the device while its songs are copied. Click OK once it is turned off, or Cancel to stop."}, boxes.Shown)
+                Assert.Equal({"Before copying, turn off automatic syncing in iTunes: select the device in iTunes, check ""Manually manage music"" and click Apply, so that iTunes does not change the device while its songs are copied. Click OK once it is turned off, or Cancel to stop."}, boxes.Shown)
                 Assert.Equal("audio of First Song", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
                 Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
 

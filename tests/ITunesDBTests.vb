@@ -54,6 +54,22 @@ Public Class ITunesDBTests
     End Sub
 
     <Fact>
+    Public Sub ReadsADatabaseWrittenByLibgpod()
+        ' data/libgpod holds an iTunesDB that Debian's libgpod 0.8.3 wrote (itdb_write): three
+        ' tracks, the master playlist "Real iPod", "Favourites" (Gamma, Alpha) and "Podcasts".
+        Dim db As New iTunesDB(IPodDevice.Connect(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "libgpod")))
+        Assert.Equal("Real iPod", db.GetiPodName)
+        Dim songs As DataRow() = db.GetSongDataTable.Rows.Cast(Of DataRow).ToArray
+        Assert.Equal({"Alpha", "Beta", "Gamma"}, songs.Select(Function(r) r("title")))
+        Assert.Equal({52, 53, 54}, songs.Select(Function(r) CInt(r("index"))))
+        Assert.Equal({":iPod_Control:Music:F02:T2.mp3", "Jazz", "Real Artist"}, {songs(2)("path"), songs(2)("genre"), songs(2)("artist")})
+        Assert.Equal({2012, 60, 4, 20, 3000, 1, 0}, {"year", "rating", "playcount", "volumeadjustment", "endtime", "excludefromshuffle", "rememberbookmark"}.Select(Function(c) CInt(songs(2)(c))))
+        Assert.Equal({1, 0, -1}, db.GetPlaylistTable.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("type"))))
+        Assert.Equal(&H3DBC1960663726DDL, db.GetPlaylistTable.Rows(0)("playlistid"))
+        Assert.Equal({"1:54", "1:52"}, db.GetPlaylistSongTable.Select("playlistindex = 1").Select(Function(r) r("playlistindex") & ":" & r("songindex")))
+    End Sub
+
+    <Fact>
     Public Sub EachCallHandsBackItsOwnSongTable()
         Using device As New TempFolder
             IPodDevice.Create(device.Path, {FullSong}, {IPodDevice.Playlist("iPod", 1, {101}, Master:=True)})

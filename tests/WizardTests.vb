@@ -53,6 +53,9 @@ Public Class WizardTests
         Assert.True(wizard.pnlStep1.Visible)
         wizard.btnStart.PerformClick()
         If wizard.pnlStep5.Visible Then
+            ' Each drive shows its free space, and the roomiest one is chosen first.
+            Dim free As Double() = wizard.cboDrive.Items.Cast(Of String).Select(Function(d) Double.Parse(d.Split("("c)(1).Replace(" GB free)", ""))).ToArray
+            Assert.Equal(Array.IndexOf(free, free.Max), wizard.cboDrive.SelectedIndex)
             wizard.cboDrive.SelectedIndex = wizard.cboDrive.Items.Cast(Of String).ToList.FindIndex(Function(d) d.StartsWith("/ "))
             wizard.btnStep5Continue.PerformClick()
             If wizard.pnlStep7.Visible Then wizard.btnStep7Continue.PerformClick()
@@ -162,6 +165,23 @@ Public Class WizardTests
                 Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
                 Assert.False(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
                 Assert.False(wizard.pnlStep12.Visible)
+            Finally
+                RemoveCopiedSongs()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASongThatCannotBeCopiedIsLoggedAndTheLogOffered()
+        Using device As New TempFolder, boxes As New MessageBoxes("OK", "No")
+            Try
+                StartWizard(MakeDevice(device.Path), True)
+                File.Delete(Path.Combine(device.Path, "iPod_Control", "Music", "F00", "AAAA.mp3"))
+                wizard.btnStep6Continue.PerformClick()
+                wizard.btnBeginCopy.PerformClick()
+                Assert.Equal("Some songs could not be copied. Do you want to see the list of errors?", boxes.Shown.Last)
+                Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
+                Assert.True(wizard.pnlStep12.Visible)
             Finally
                 RemoveCopiedSongs()
             End Try

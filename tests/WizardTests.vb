@@ -17,8 +17,11 @@ Public Class WizardTests
 
     Private wizard As StepByStep
 
+    ''' <summary>Closes the wizard and removes the songs it copied.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If wizard IsNot Nothing Then wizard.Close()
+        If wizard Is Nothing Then Return
+        If wizard.cboDrive.SelectedIndex > -1 AndAlso Directory.Exists(SongsRoot) Then Directory.Delete(SongsRoot, True)
+        wizard.Close()
     End Sub
 
     Private Shared Function MakeDevice(Folder As String) As String
@@ -68,123 +71,99 @@ Public Class WizardTests
         Return wizard.cboDrive.Text.Substring(0, 2) & "\" & ProductOf(GetType(StepByStep)) & " Songs\"
     End Function
 
-    Private Sub RemoveCopiedSongs()
-        If wizard IsNot Nothing AndAlso wizard.cboDrive.SelectedIndex > -1 AndAlso Directory.Exists(SongsRoot) Then Directory.Delete(SongsRoot, True)
-    End Sub
-
     <Fact>
     Public Sub CopiesEverySongIntoFoldersAndITunesAndMakesThePlaylistsAgain()
         Using device As New TempFolder, boxes As New MessageBoxes("OK")
-            Try
-                StartWizard(MakeDevice(device.Path), True)
-                Assert.True(wizard.chkImportIntoiTunes.Checked)
-                Assert.Equal("Test iPod", wizard.cboiPod.Text)
-                wizard.btnStep6Continue.PerformClick()
-                Assert.True(wizard.pnlStep8.Visible)
-                wizard.btnBeginCopy.PerformClick()
+            StartWizard(MakeDevice(device.Path), True)
+            Assert.True(wizard.chkImportIntoiTunes.Checked)
+            Assert.Equal("Test iPod", wizard.cboiPod.Text)
+            wizard.btnStep6Continue.PerformClick()
+            Assert.True(wizard.pnlStep8.Visible)
+            wizard.btnBeginCopy.PerformClick()
 
-                Assert.True(wizard.pnlStep12.Visible)
-                Assert.Equal({"Before copying, turn off automatic syncing in iTunes: select the device in iTunes, check ""Manually manage music"" and click Apply, so that iTunes does not change the device while its songs are copied. Click OK once it is turned off, or Cancel to stop."}, boxes.Shown)
-                Assert.Equal("audio of First Song", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
-                Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
+            Assert.True(wizard.pnlStep12.Visible)
+            Assert.Equal({"Before copying, turn off automatic syncing in iTunes: select the device in iTunes, check ""Manually manage music"" and click Apply, so that iTunes does not change the device while its songs are copied. Click OK once it is turned off, or Cancel to stop."}, boxes.Shown)
+            Assert.Equal("audio of First Song", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
+            Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
 
-                Dim imported As IITUserPlaylist = Playlist(ProductOf(GetType(StepByStep)))
-                Assert.Equal({"First Song", "Second Song"}, Names(imported.Tracks))
-                Dim track As IITFileOrCDTrack = imported.Tracks(1)
-                Assert.Equal({"Album", "Band", "Rock", "c", "cat", "comp", "grp"}, {track.Album, track.Artist, track.Genre, track.Comment, track.Category, track.Composer, track.Grouping})
-                Assert.Equal({60, 5, 2, 1, 9, 3, 20, 2001, 1, 215}, {track.Rating, track.PlayedCount, track.DiscCount, track.DiscNumber, track.TrackCount, track.TrackNumber, track.VolumeAdjustment, track.Year, track.Start, track.Finish})
-                Assert.Equal({True, True, True}, {track.Compilation, track.ExcludeFromShuffle, track.RememberBookmark})
-                Assert.Equal(New DateTime(2023, 11, 14, 22, 13, 20), track.PlayedDate)
+            Dim imported As IITUserPlaylist = Playlist(ProductOf(GetType(StepByStep)))
+            Assert.Equal({"First Song", "Second Song"}, Names(imported.Tracks))
+            Dim track As IITFileOrCDTrack = imported.Tracks(1)
+            Assert.Equal({"Album", "Band", "Rock", "c", "cat", "comp", "grp"}, {track.Album, track.Artist, track.Genre, track.Comment, track.Category, track.Composer, track.Grouping})
+            Assert.Equal({60, 5, 2, 1, 9, 3, 20, 2001, 1, 215}, {track.Rating, track.PlayedCount, track.DiscCount, track.DiscNumber, track.TrackCount, track.TrackNumber, track.VolumeAdjustment, track.Year, track.Start, track.Finish})
+            Assert.Equal({True, True, True}, {track.Compilation, track.ExcludeFromShuffle, track.RememberBookmark})
+            Assert.Equal(New DateTime(2023, 11, 14, 22, 13, 20), track.PlayedDate)
 
-                Assert.Equal({"Second Song", "First Song"}, Names(Playlist("Favourites").Tracks))
-                Assert.Null(Playlist("Podcasts"))
-                Assert.Null(Playlist("Test iPod"))
-            Finally
-                RemoveCopiedSongs()
-            End Try
+            Assert.Equal({"Second Song", "First Song"}, Names(Playlist("Favourites").Tracks))
+            Assert.Null(Playlist("Podcasts"))
+            Assert.Null(Playlist("Test iPod"))
         End Using
     End Sub
 
     <Fact>
     Public Sub SkipsSongsAlreadyInITunesNumbersTakenNamesAndRefillsExistingPlaylists()
         Using device As New TempFolder, boxes As New MessageBoxes("OK")
-            Try
-                StartWizard(MakeDevice(device.Path), True)
-                Dim known As IITTrack = Library.AddFile("/music/First Song.mp3").Tracks(1)
-                known.Album = "Album"
-                known.Artist = "Band"
-                Dim favourites As IITUserPlaylist = Playlist("Favourites")
-                If favourites Is Nothing Then favourites = New iTunesApp().CreatePlaylist("Favourites")
-                favourites.AddFile("/music/Stray.mp3")
-                Directory.CreateDirectory(SongsRoot() & "Rock\Band\Album")
-                File.WriteAllText(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a", "already there")
+            StartWizard(MakeDevice(device.Path), True)
+            Dim known As IITTrack = Library.AddFile("/music/First Song.mp3").Tracks(1)
+            known.Album = "Album"
+            known.Artist = "Band"
+            Dim favourites As IITUserPlaylist = Playlist("Favourites")
+            If favourites Is Nothing Then favourites = New iTunesApp().CreatePlaylist("Favourites")
+            favourites.AddFile("/music/Stray.mp3")
+            Directory.CreateDirectory(SongsRoot() & "Rock\Band\Album")
+            File.WriteAllText(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a", "already there")
 
-                wizard.btnStep6Continue.PerformClick()
-                wizard.btnBeginCopy.PerformClick()
+            wizard.btnStep6Continue.PerformClick()
+            wizard.btnBeginCopy.PerformClick()
 
-                Assert.False(File.Exists(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
-                Assert.Equal("already there", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
-                Assert.Equal("audio of Second Song", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - Second Song_0001.m4a"))
-                Assert.Single(Names(Library.Tracks).Where(Function(n) n = "First Song"))
-                Assert.Equal({"Second Song"}, Names(Playlist(ProductOf(GetType(StepByStep))).Tracks))
-                Assert.Equal({"Second Song", "First Song"}, Names(favourites.Tracks))
-            Finally
-                RemoveCopiedSongs()
-            End Try
+            Assert.False(File.Exists(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
+            Assert.Equal("already there", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
+            Assert.Equal("audio of Second Song", File.ReadAllText(SongsRoot() & "Rock\Band\Album\Band - Second Song_0001.m4a"))
+            Assert.Single(Names(Library.Tracks).Where(Function(n) n = "First Song"))
+            Assert.Equal({"Second Song"}, Names(Playlist(ProductOf(GetType(StepByStep))).Tracks))
+            Assert.Equal({"Second Song", "First Song"}, Names(favourites.Tracks))
         End Using
     End Sub
 
     <Fact>
     Public Sub WithoutITunesItAsksThenCopiesToTheDriveOnly()
         Using device As New TempFolder, boxes As New MessageBoxes("Yes")
-            Try
-                StartWizard(MakeDevice(device.Path), False)
-                Assert.Equal({"iTunes does not seem to be installed. Do you want to go on and copy the songs to a drive only?"}, boxes.Shown)
-                Assert.False(wizard.chkImportIntoiTunes.Enabled)
-                Assert.True(wizard.pnlStep6.Visible)
-                Assert.EndsWith("(No)", wizard.lblStep7.Text)
-                wizard.btnStep6Continue.PerformClick()
-                wizard.btnBeginCopy.PerformClick()
-                Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
-                Assert.Equal(0, Library.Tracks.Count)
-            Finally
-                RemoveCopiedSongs()
-            End Try
+            StartWizard(MakeDevice(device.Path), False)
+            Assert.Equal({"iTunes does not seem to be installed. Do you want to go on and copy the songs to a drive only?"}, boxes.Shown)
+            Assert.False(wizard.chkImportIntoiTunes.Enabled)
+            Assert.True(wizard.pnlStep6.Visible)
+            Assert.EndsWith("(No)", wizard.lblStep7.Text)
+            wizard.btnStep6Continue.PerformClick()
+            wizard.btnBeginCopy.PerformClick()
+            Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
+            Assert.Equal(0, Library.Tracks.Count)
         End Using
     End Sub
 
     <Fact>
     Public Sub CancelStopsTheCopyAfterTheCurrentSong()
         Using device As New TempFolder, boxes As New MessageBoxes("OK")
-            Try
-                StartWizard(MakeDevice(device.Path), False)
-                wizard.btnStep6Continue.PerformClick()
-                AddHandler wizard.lblCopyMessage.TextChanged, Sub() If wizard.btnCancel.Enabled Then wizard.btnCancel.PerformClick()
-                wizard.btnBeginCopy.PerformClick()
-                Assert.Equal("Copying was cancelled.", wizard.lblCopyMessage.Text)
-                Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
-                Assert.False(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
-                Assert.False(wizard.pnlStep12.Visible)
-            Finally
-                RemoveCopiedSongs()
-            End Try
+            StartWizard(MakeDevice(device.Path), False)
+            wizard.btnStep6Continue.PerformClick()
+            AddHandler wizard.lblCopyMessage.TextChanged, Sub() If wizard.btnCancel.Enabled Then wizard.btnCancel.PerformClick()
+            wizard.btnBeginCopy.PerformClick()
+            Assert.Equal("Copying was cancelled.", wizard.lblCopyMessage.Text)
+            Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - First Song.mp3"))
+            Assert.False(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
+            Assert.False(wizard.pnlStep12.Visible)
         End Using
     End Sub
 
     <Fact>
     Public Sub ASongThatCannotBeCopiedIsLoggedAndTheLogOffered()
         Using device As New TempFolder, boxes As New MessageBoxes("OK", "No")
-            Try
-                StartWizard(MakeDevice(device.Path), True)
-                File.Delete(Path.Combine(device.Path, "iPod_Control", "Music", "F00", "AAAA.mp3"))
-                wizard.btnStep6Continue.PerformClick()
-                wizard.btnBeginCopy.PerformClick()
-                Assert.Equal("Some songs could not be copied. Do you want to see the list of errors?", boxes.Shown.Last)
-                Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
-                Assert.True(wizard.pnlStep12.Visible)
-            Finally
-                RemoveCopiedSongs()
-            End Try
+            StartWizard(MakeDevice(device.Path), True)
+            File.Delete(Path.Combine(device.Path, "iPod_Control", "Music", "F00", "AAAA.mp3"))
+            wizard.btnStep6Continue.PerformClick()
+            wizard.btnBeginCopy.PerformClick()
+            Assert.Equal("Some songs could not be copied. Do you want to see the list of errors?", boxes.Shown.Last)
+            Assert.True(File.Exists(SongsRoot() & "Rock\Band\Album\Band - Second Song.m4a"))
+            Assert.True(wizard.pnlStep12.Visible)
         End Using
     End Sub
 

@@ -9,9 +9,7 @@ Public Class Internet
     ''' Lets the default proxy log in with the user's own credentials.
     ''' </summary>
     Public Shared Sub SetupProxy()
-        If WebRequest.DefaultWebProxy IsNot Nothing Then
-            WebRequest.DefaultWebProxy.Credentials = CredentialCache.DefaultCredentials
-        End If
+        WebRequest.DefaultWebProxy.Credentials = CredentialCache.DefaultCredentials
     End Sub
 
     ''' <summary>

@@ -96,6 +96,15 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheHelpFileThatMainNamesLiesBesideTheProgramAndHoldsItsTopic()
+        ' Main names StartupPath & "\" & ProductName & ".chm", beside the program (CodeBase: the tests run a shadow copy).
+        Dim helpFile As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(AppMain).Assembly.CodeBase).LocalPath), Product & ".chm")
+        Dim help As String = Encoding.ASCII.GetString(File.ReadAllBytes(helpFile))
+        Assert.StartsWith("ITSF", help)
+        Assert.Contains("/snowball.html", help)
+    End Sub
+
     Private Shared Function SongRow(Optional Title As String = "Title", Optional Album As String = "Album", Optional Track As Object = 7) As DataRow
         Dim table As New DataTable
         For Each column As String In {"artist", "album", "genre", "title", "track", "year", "bitrate", "path"}

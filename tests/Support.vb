@@ -69,6 +69,11 @@ Public Class TestWebServer
     Private ReadOnly pages As New Dictionary(Of String, String)
 
     Public Sub New()
+        ' Mono posts WebClient's DownloadStringCompleted to the thread that made the process's first
+        ' control, which need not be this test's thread, and that never pumps it. With no Windows Forms
+        ' context here, the event is raised on the thread pool instead.
+        WindowsFormsSynchronizationContext.AutoInstall = False
+        SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
         probe.Start()
         Url = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port & "/"
@@ -108,6 +113,7 @@ Public Class TestWebServer
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        WindowsFormsSynchronizationContext.AutoInstall = True
         listener.Close()
     End Sub
 End Class

@@ -1484,11 +1484,13 @@ End Sub
     Private Sub mnuRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRegister.Click
         Dim thisLicenseForm As New License
         thisLicenseForm.ShowDialog()
+        thisLicenseForm.Dispose()
     End Sub
 
     Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
         Dim thisAboutForm As New About
         thisAboutForm.ShowDialog()
+        thisAboutForm.Dispose()
     End Sub
 
     Private Sub mnuContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuContents.Click

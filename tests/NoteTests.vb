@@ -37,6 +37,11 @@ Public Class NoteTests
             Assert.True(CBool(listed("multipart")))
             Assert.EndsWith("Diary", listed("title").ToString)
             Assert.Equal(body, Note.GetEntireNoteText(drive.Path, "", listed("filename").ToString, False))
+
+            ' Overwriting replaces the pages in the same folder.
+            Dim shorter As String = body.Substring(0, 5000)
+            Assert.Equal(folder, Note.TransferNoteToiPod(drive.Path, "Diary", shorter, "", True, "Diary"))
+            Assert.Equal(shorter, Note.GetEntireNoteText(drive.Path, "", listed("filename").ToString, False))
         End Using
     End Sub
 
@@ -54,6 +59,10 @@ Public Class NoteTests
                 Assert.Equal("Ask about" & nl & " " & nl & "the car" & nl, Note.GetEntireNoteText(drive.Path, "", listed("filename").ToString, True))
                 Assert.True(Note.DeleteNoteFromiPod(drive.Path, "", listed("filename").ToString, True))
                 Assert.Empty(Notes(drive.Path, AsContacts:=True))
+
+                ' The folders of contact notes are listed from where they are written.
+                Note.TransferNoteToiPod(drive.Path, "Call Ann", "x", "Home")
+                Assert.EndsWith("Home", Note.GetFolderList(drive.Path, "", True).Rows.Cast(Of DataRow).Single()("foldername").ToString)
             Finally
                 SetNotesSetting("NoteLocation", "N")
             End Try
@@ -71,8 +80,8 @@ Public Class NoteTests
             Assert.False(Note.DeleteNoteFromiPod(drive.Path, "Old", one("filename").ToString, False))
             Assert.Single(Notes(drive.Path, "Old"))
 
-            ' Notes written before the date go, newer ones stay.
-            Assert.True(Note.DeleteNotesByDate(drive.Path, "Work", DateTime.Now.AddDays(-1)))
+            ' Notes written before the date go, newer ones stay, and the result tells whether any went.
+            Assert.False(Note.DeleteNotesByDate(drive.Path, "Work", DateTime.Now.AddDays(-1)))
             Assert.Single(Notes(drive.Path, "Work"))
             Assert.True(Note.DeleteNotesByDate(drive.Path, "", DateTime.Now.AddDays(1)))
             Assert.False(Directory.Exists(drive.Path & "Notes"))

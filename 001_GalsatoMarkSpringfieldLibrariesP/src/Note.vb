@@ -166,13 +166,13 @@ Public Class Note
                 ' The folder must exist before StreamWriter opens the file.
                 If Not Directory.Exists(NotePrefix) Then Directory.CreateDirectory(NotePrefix)
 
-                Dim nf As New StreamWriter(FilePath, False, Encoding.UTF8)
-                ' Readers skip a first line starting with "<?xml encoding" and then treat the next
-                ' line as the title, so these two lines must stay in this order.
-                nf.WriteLine("<?xml encoding=""UTF8""?>")
-                nf.WriteLine("<TITLE>" & Title.Trim & "</TITLE>")
-                nf.Write(Body)
-                nf.Close()
+                Using nf As New StreamWriter(FilePath, False, Encoding.UTF8)
+                    ' Readers skip a first line starting with "<?xml encoding" and then treat the next
+                    ' line as the title, so these two lines must stay in this order.
+                    nf.WriteLine("<?xml encoding=""UTF8""?>")
+                    nf.WriteLine("<TITLE>" & Title.Trim & "</TITLE>")
+                    nf.Write(Body)
+                End Using
 
                 NotePath = FilePath
 
@@ -194,7 +194,8 @@ Public Class Note
                 ' Create the Note folder for a multi-paged note
                 i = 0
                 ' Picks the first free folder name, checking only folders, so a single-file note
-                ' named "Note.txt" does not block a folder named "Note".
+                ' named "Note.txt" does not block a folder named "Note". With overwrite the first
+                ' name is taken and its old pages are removed so that they are replaced.
                 Do
 
                     If i = 0 Then
@@ -204,7 +205,8 @@ Public Class Note
                     End If
                     FilePath = NotePrefix & FileName & "\"
                     i = i + 1
-                Loop While Directory.Exists(FilePath)
+                Loop While Not OverwriteDuplicate AndAlso Directory.Exists(FilePath)
+                If OverwriteDuplicate AndAlso Directory.Exists(FilePath) Then Directory.Delete(FilePath, True)
 
                 ' We'll put the pages in this directory on the iPod
 
@@ -329,36 +331,36 @@ Public Class Note
 
             If Not Directory.Exists(ContactPath) Then Directory.CreateDirectory(ContactPath)
 
-            Dim nf As New StreamWriter(FilePath, False, Encoding.UTF8)
-            nf.WriteLine("BEGIN:VCARD")
-            ' GetNoteList and GetEntireNoteText accept only vCards whose second line is exactly
-            ' this PRODID line, which tells these notes apart from other contacts.
-            nf.WriteLine("PRODID:" & Application.ProductName)
-            nf.WriteLine("FN:" & NamePrefix & Title)
+            Using nf As New StreamWriter(FilePath, False, Encoding.UTF8)
+                nf.WriteLine("BEGIN:VCARD")
+                ' GetNoteList and GetEntireNoteText accept only vCards whose second line is exactly
+                ' this PRODID line, which tells these notes apart from other contacts.
+                nf.WriteLine("PRODID:" & Application.ProductName)
+                nf.WriteLine("FN:" & NamePrefix & Title)
 
-            ' Drops one leading line break so the first ORG line carries text.
-            If Body.StartsWith(Environment.NewLine) Then _
-                Body = Body.Substring(Environment.NewLine.Length)
-            Dim sr As New StringReader(Body)
-            Dim ContentLine As String = sr.ReadLine()
-            Do Until ContentLine Is Nothing
+                ' Drops one leading line break so the first ORG line carries text.
+                If Body.StartsWith(Environment.NewLine) Then _
+                    Body = Body.Substring(Environment.NewLine.Length)
+                Dim sr As New StringReader(Body)
+                Dim ContentLine As String = sr.ReadLine()
+                Do Until ContentLine Is Nothing
 
-                ' Each body line becomes its own ORG line. Blank lines are written as "ORG: " and
-                ' read back as a single space.
-                If ContentLine.Trim.Length = 0 Then
-                    nf.WriteLine("ORG: ")
-                Else
-                    nf.WriteLine("ORG:" & ContentLine)
-                End If
+                    ' Each body line becomes its own ORG line. Blank lines are written as "ORG: " and
+                    ' read back as a single space.
+                    If ContentLine.Trim.Length = 0 Then
+                        nf.WriteLine("ORG: ")
+                    Else
+                        nf.WriteLine("ORG:" & ContentLine)
+                    End If
 
-                ContentLine = sr.ReadLine()
-            Loop
+                    ContentLine = sr.ReadLine()
+                Loop
 
-            sr.Close()
+                sr.Close()
 
-            nf.WriteLine("END:VCARD")
+                nf.WriteLine("END:VCARD")
 
-            nf.Close()
+            End Using
 
         Catch ex As Exception
 
@@ -522,6 +524,7 @@ Public Class Note
 
                         If File.GetLastWriteTime(fileName) < DeleteToDate Then
                             File.Delete(fileName)
+                            rv = True
                         End If
 
                     Next
@@ -534,10 +537,6 @@ Public Class Note
                 End If
 
             End If
-
-            ' Reaching here sets True even when nothing matched, so False comes only from the
-            ' exception path.
-            rv = True
 
         Catch ex As Exception
 
@@ -641,9 +640,9 @@ Public Class Note
         End If
 
         Dim NotePrefix As String
-        If IncludeAppFolder Then
-            ' Here the ProductName folder is included for contacts too only when IncludeAppFolder
-            ' is set.
+        If IncludeAppFolder OrElse NotesAsContacts Then
+            ' Contacts always lie under the ProductName folder, where SaveNoteAsContact writes
+            ' them; text notes only when IncludeAppFolder is set.
             NotePrefix = iPodDriveLetter & _ipodnoteroot & Application.ProductName & "\" & NoteDir
         Else
             NotePrefix = iPodDriveLetter & _ipodnoteroot & NoteDir

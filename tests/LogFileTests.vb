@@ -27,6 +27,13 @@ Public Class LogFileTests
         Using boxes As New MessageBoxes("OK")
             LogFile.WriteLog("Tests.Module", "shown to the user", True, True)
             Assert.Contains("Message:   shown to the user", boxes.Shown.Single)
+
+            ' A log that another program holds open is passed over, and the entry still shown.
+            Dim logPath As String = Path.Combine(Application.UserAppDataPath, ProductOf(GetType(LogFile)) & ".log")
+            Using held As New FileStream(logPath, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
+                LogFile.WriteLog("Tests.Module", "while the log is held", True, True)
+            End Using
+            Assert.Contains("Message:   while the log is held", boxes.Shown.Last)
         End Using
     End Sub
 

@@ -17,7 +17,7 @@ Public Class LogFile
     Public Shared Sub WriteLog(ByVal Location As String, ByVal LogText As String, ByVal IsError As Boolean, ByVal DisplayMessageBox As Boolean)
 
         Dim AppPath As String = Application.UserAppDataPath + "\" + Application.ProductName + ".log"
-        Dim Log As StreamWriter
+        Dim Log As StreamWriter = Nothing
 
         If File.Exists(AppPath) Then
             Try
@@ -34,9 +34,6 @@ Public Class LogFile
             End Try
         End If
 
-        ' Append mode creates the file if it is missing, including just after a rotation.
-        Log = New StreamWriter(AppPath, True)
-
         Try
 
             Dim sb As New StringBuilder()
@@ -47,11 +44,15 @@ Public Class LogFile
 
             If DisplayMessageBox Then
                 If IsError Then
-                    MessageBox.Show(sb.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                    MessageBox.Show(sb.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                 Else
                     MessageBox.Show(sb.ToString, "Message", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                 End If
             End If
+
+            ' Append mode creates the file if it is missing, including just after a rotation.
+            ' Opened here, so a log that is locked or denied is passed over like a failed write.
+            Log = New StreamWriter(AppPath, True)
 
             ' A blank line separates each entry from the one before it.
             Log.WriteLine()
@@ -62,8 +63,8 @@ Public Class LogFile
 
         Catch
         Finally
-            ' Closing in Finally releases the file even when the message box or a write throws.
-            Log.Close()
+            ' Closing in Finally releases the file even when a write throws.
+            If Log IsNot Nothing Then Log.Close()
         End Try
 
     End Sub

@@ -48,6 +48,10 @@ Public Class OutlookFolderControlTests
         contacts.trvFolders.Nodes(0).Expand()
         Assert.Equal({"Contacts"}, contacts.trvFolders.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         Assert.False(contacts.trvFolders.Nodes(0).Nodes(0).Checked)
+
+        ' A checked store is shown checked again too.
+        again.trvFolders.Nodes(0).Checked = True
+        Assert.True(Show(app, Outlook.OlItemType.olMailItem).trvFolders.Nodes(0).Checked)
     End Sub
 
 End Class

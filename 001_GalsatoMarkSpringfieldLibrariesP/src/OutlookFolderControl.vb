@@ -158,6 +158,8 @@ Public Class OutlookFolderControl
                     ' The placeholder gives the node an expand sign so BeforeExpand fires and
                     ' loads the real children.
                     newnode.Nodes.Add("dummy node")
+                    ' Checked before the node joins the tree, so AfterCheck does not run for it.
+                    newnode.Checked = checkedFolderDataSet.Tables(0).Select("storeid = '" & folder.StoreID & "' AND entryid = '" & folder.EntryID & "'").GetLength(0) > 0
                     trvFolders.Nodes.Add(newnode)
                 End If
             Catch
@@ -286,7 +288,8 @@ Public Class OutlookFolderControl
                     End If
                 End If
             Next
-        Catch
+        Catch ex As Exception
+            WriteLog("OutlookFolderControl.BeforeExpand", ex.Message, True, True)
         Finally
             ' Resetting in Finally means a failed load cannot leave AfterCheck turned off for
             ' good.

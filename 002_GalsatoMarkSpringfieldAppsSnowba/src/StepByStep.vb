@@ -271,7 +271,7 @@ End Sub
                 If Not copyCancelled Then
                     NextStep()
                 Else
-                    SetFlag(10, "flagred.png")
+                    SetFlag(9, "flagred.png")
                     CopyMessage(textRes.GetString("MSG_SONG_COPY_CANCELLED"))
                     Exit Sub
                 End If
@@ -314,8 +314,9 @@ End Sub
         Dim stm As String = ""
         Dim i As Integer
         Try
-            stm = Convert.ToString( _
-            Registry.ClassesRoot.OpenSubKey("applications").OpenSubKey("iTunes.exe").OpenSubKey("shell").OpenSubKey("open").OpenSubKey("command").GetValue(Nothing))
+            Using command As RegistryKey = Registry.ClassesRoot.OpenSubKey("applications\iTunes.exe\shell\open\command")
+                stm = Convert.ToString(command.GetValue(Nothing))
+            End Using
 
             'the return will usually be something like
             '"C:\Program Files\iTunes\iTunes.exe" "%1" /play

@@ -822,9 +822,9 @@ End Sub
                             ' False overwrites any earlier log. The file is written only if the
                             ' user asks to see the errors, then opened with its associated
                             ' program.
-                            Dim ErrorWriter As New StreamWriter(ErrorFile, False)
-                            ErrorWriter.WriteLine(errorLog.ToString)
-                            ErrorWriter.Close()
+                            Using ErrorWriter As New StreamWriter(ErrorFile, False)
+                                ErrorWriter.WriteLine(errorLog.ToString)
+                            End Using
 
                             System.Diagnostics.Process.Start(ErrorFile)
                         End If

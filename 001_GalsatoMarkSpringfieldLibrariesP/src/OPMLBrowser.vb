@@ -192,11 +192,10 @@ Public Class OPMLBrowser
 
                 'fix another text attribute
                 foundPosition = 0
-                Const OPENQUOTETEXT2 As String = " text="""
                 Do
                     ' Same scan as above, but it turns the first apostrophe inside each text
                     ' value into "&apos;".
-                    foundPosition = XMLDoc.IndexOf(OPENQUOTETEXT2, foundPosition + 1)
+                    foundPosition = XMLDoc.IndexOf(OPENQUOTETEXT, foundPosition + 1)
                     If foundPosition > -1 Then
                         endOfAttributePosition = XMLDoc.IndexOf("""", foundPosition + 8)
                         If endOfAttributePosition > -1 Then
@@ -263,12 +262,12 @@ Public Class OPMLBrowser
 
                                         Dim Title As String = xr.GetAttribute("text")
                                         Dim Type As String = xr.GetAttribute("type")
-                                        Dim settingNode As New TreeNode
-                                        settingNode.Text = Title
-                                        Dim TransferTypeSystem As Boolean = True
+                                        Dim outlineNode As New TreeNode
+                                        outlineNode.Text = Title
+                                        Dim IsDirectory As Boolean = True
                                         ' Types other than link keep an empty Tag and the
                                         ' folder images.
-                                        settingNode.Tag = ""
+                                        outlineNode.Tag = ""
                                         If Type Is Nothing OrElse Type = "link" Then
                                             Try
                                                 Dim Url As String = xr.GetAttribute("url")
@@ -281,34 +280,34 @@ Public Class OPMLBrowser
                                                 If Url Is Nothing Then
                                                     Url = xr.GetAttribute("URL")
                                                 End If
-                                                settingNode.Tag = Url
+                                                outlineNode.Tag = Url
                                                 ' When none of the four attributes exists, Url is
                                                 ' Nothing and this line throws. The empty Catch then
                                                 ' leaves a folder node whose Tag is Nothing.
-                                                TransferTypeSystem = Url.ToUpper.EndsWith(".OPML")
-                                                If TransferTypeSystem Then
+                                                IsDirectory = Url.ToUpper.EndsWith(".OPML")
+                                                If IsDirectory Then
                                                     ' The placeholder child gives the node an expand
                                                     ' box, and BeforeExpand swaps it for the linked
                                                     ' directory. The .OPML test ignores case.
-                                                    settingNode.Nodes.Add("DummyNode")
+                                                    outlineNode.Nodes.Add("DummyNode")
                                                 End If
                                             Catch
                                             End Try
                                         End If
-                                        If TransferTypeSystem Then
-                                            settingNode.ImageIndex = 0
-                                            settingNode.SelectedImageIndex = 1
+                                        If IsDirectory Then
+                                            outlineNode.ImageIndex = 0
+                                            outlineNode.SelectedImageIndex = 1
                                         Else
-                                            settingNode.ImageIndex = 2
-                                            settingNode.SelectedImageIndex = 3
+                                            outlineNode.ImageIndex = 2
+                                            outlineNode.SelectedImageIndex = 3
                                         End If
                                         Try
-                                            folder.Nodes.Add(settingNode)
+                                            folder.Nodes.Add(outlineNode)
                                             ' A self-closing outline raises no EndElement, so
                                             ' making it the current folder would leave every
                                             ' later node one level too deep.
                                             If xr.IsEmptyElement = False Then
-                                                folder = settingNode
+                                                folder = outlineNode
                                             End If
                                         Catch ex As Exception
                                             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -363,13 +362,13 @@ Public Class OPMLBrowser
 
     Private Sub tvwItems_BeforeExpand(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles tvwItems.BeforeExpand
         If loading = False AndAlso e.Node.Tag Is Nothing = False Then
-            Dim TransferTypeSystem As Boolean = e.Node.Tag.ToString = "" OrElse e.Node.Tag.ToString.ToUpper.EndsWith(".OPML")
-            Dim PlaylistUrl As String = e.Node.Tag.ToString
+            Dim IsDirectory As Boolean = e.Node.Tag.ToString = "" OrElse e.Node.Tag.ToString.ToUpper.EndsWith(".OPML")
+            Dim DirectoryUrl As String = e.Node.Tag.ToString
             ' A single placeholder child marks a branch not yet loaded, so each branch is
             ' downloaded once. A Tag of "" counts as a directory but never downloads.
-            If TransferTypeSystem AndAlso PlaylistUrl.Length > 0 AndAlso e.Node.Nodes.Count = 1 AndAlso e.Node.Nodes(0).Text = "DummyNode" Then
+            If IsDirectory AndAlso DirectoryUrl.Length > 0 AndAlso e.Node.Nodes.Count = 1 AndAlso e.Node.Nodes(0).Text = "DummyNode" Then
                 e.Node.Nodes(0).Remove()
-                LoadOPML(e.Node, PlaylistUrl, e.Node.Text, "")
+                LoadOPML(e.Node, DirectoryUrl, e.Node.Text, "")
             End If
         End If
     End Sub

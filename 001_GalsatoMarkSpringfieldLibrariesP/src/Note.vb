@@ -434,14 +434,14 @@ Public Class Note
 
         ' Both roots are always pruned, whatever NoteLocation is set to. The result is True if
         ' either call returns True.
-        Dim actv_Note As Boolean = DeleteNotesByDate(iPodDriveLetter, NotePath, DeleteToDate, False)
-        Dim actv_Contact As Boolean = DeleteNotesByDate(iPodDriveLetter, NotePath, DeleteToDate, True)
+        Dim NotesDeleted As Boolean = DeleteNotesByDate(iPodDriveLetter, NotePath, DeleteToDate, False)
+        Dim ContactsDeleted As Boolean = DeleteNotesByDate(iPodDriveLetter, NotePath, DeleteToDate, True)
 
-        If actv_Note Then
+        If NotesDeleted Then
             Return True
         End If
 
-        Return actv_Contact
+        Return ContactsDeleted
 
     End Function
 
@@ -460,11 +460,10 @@ Public Class Note
                                        ByVal AsContact As Boolean) As Boolean
         Dim rv As Boolean = False
 
-        Dim setctl As New SettingsDB
-        Dim SB As New StringBuilder
+        Dim settings As New SettingsDB
         Dim DestinationPath As String
         Dim IncludeAppFolder As Boolean = _
-                System.Convert.ToBoolean(setctl.GetSetting("Notes Library", "IncludeAppFolder", "False"))
+                System.Convert.ToBoolean(settings.GetSetting("Notes Library", "IncludeAppFolder", "False"))
 
         Try
 
@@ -564,10 +563,9 @@ Public Class Note
 
         Dim rv As Boolean = False
 
-        Dim setctl As New SettingsDB
-        Dim SB As New StringBuilder
+        Dim settings As New SettingsDB
         Dim IncludeAppFolder As Boolean = _
-                System.Convert.ToBoolean(setctl.GetSetting("Notes Library", "IncludeAppFolder", "False"))
+                System.Convert.ToBoolean(settings.GetSetting("Notes Library", "IncludeAppFolder", "False"))
 
         Try
 
@@ -626,9 +624,9 @@ Public Class Note
         rv.Columns.Add("foldername", Type.GetType("System.String"))
         rv.Columns.Add("folderpath", Type.GetType("System.String"))
 
-        Dim setctl As New SettingsDB
+        Dim settings As New SettingsDB
         Dim IncludeAppFolder As Boolean = _
-            System.Convert.ToBoolean(setctl.GetSetting("Notes Library", "IncludeAppFolder", "False"))
+            System.Convert.ToBoolean(settings.GetSetting("Notes Library", "IncludeAppFolder", "False"))
 
         If NoteDir.Length Then NoteDir &= "\"
 
@@ -686,9 +684,9 @@ Public Class Note
         rv.Columns.Add("filename", Type.GetType("System.String"))
         rv.Columns.Add("multipart", Type.GetType("System.Boolean"))
 
-        Dim setctl As New SettingsDB
+        Dim settings As New SettingsDB
         Dim IncludeAppFolder As Boolean = _
-            System.Convert.ToBoolean(setctl.GetSetting("Notes Library", "IncludeAppFolder", "False"))
+            System.Convert.ToBoolean(settings.GetSetting("Notes Library", "IncludeAppFolder", "False"))
 
         If NotesAsContacts Then
 
@@ -707,22 +705,22 @@ Public Class Note
                     ' Skips BEGIN:VCARD. Comparing Nothing with "=" in VB treats it as "", so a
                     ' one-line file is simply skipped.
                     reader.ReadLine()
-                    Dim _prodid As String = reader.ReadLine()
+                    Dim _vcfLine As String = reader.ReadLine()
 
                     Try
 
-                        If _prodid = "PRODID:" & Application.ProductName Then
+                        If _vcfLine = "PRODID:" & Application.ProductName Then
 
                             Dim lastIndex As Integer = _vcfPath.LastIndexOf("\")
                             _fname = _vcfPath.Substring(lastIndex + 1)
 
-                            _prodid = reader.ReadLine()
+                            _vcfLine = reader.ReadLine()
                             Dim _title As String
-                            If _prodid.StartsWith("FN:") Then
+                            If _vcfLine.StartsWith("FN:") Then
                                 ' Substring(4) drops "FN:" and one more character, which is the
                                 ' "_" that TransferNoteToiPod adds. For example, "FN:_Shopping"
                                 ' gives "Shopping".
-                                _title = _prodid.Substring(4)
+                                _title = _vcfLine.Substring(4)
                             Else
                                 _title = _fname
                             End If
@@ -836,11 +834,11 @@ Public Class Note
         ' Supplies the localized "note not found" message.
         Dim rm As New ResourceManager("Galsato.Mark.Springfield.Libraries.PluginLibrary.AppText", Assembly.GetExecutingAssembly)
 
-        Dim setctl As New SettingsDB
+        Dim settings As New SettingsDB
         Dim SB As New StringBuilder
         Dim NoteText As String
         Dim IncludeAppFolder As Boolean = _
-                System.Convert.ToBoolean(setctl.GetSetting("Notes Library", "IncludeAppFolder", "False"))
+                System.Convert.ToBoolean(settings.GetSetting("Notes Library", "IncludeAppFolder", "False"))
 
         Try
 
@@ -931,12 +929,12 @@ Public Class Note
 
                     Dim reader As New StreamReader(NotePath & NoteFileName, System.Text.Encoding.UTF8)
                     reader.ReadLine()
-                    Dim _prodid As String = reader.ReadLine()
+                    Dim _vcfLine As String = reader.ReadLine()
 
                     Try
 
                         ' vCards from other sources yield an empty string.
-                        If Not _prodid = "PRODID:" & Application.ProductName Then
+                        If Not _vcfLine = "PRODID:" & Application.ProductName Then
 
                             ' This is some other contact without notes.
 
@@ -944,15 +942,15 @@ Public Class Note
 
                             Do
 
-                                _prodid = reader.ReadLine()
+                                _vcfLine = reader.ReadLine()
                                 ' Substring(4) removes exactly "ORG:". Each line gets a line break
                                 ' appended, so the result ends with one.
-                                If Not _prodid Is Nothing AndAlso _prodid.StartsWith("ORG:") Then
-                                    SB.Append(_prodid.Substring(4))
+                                If Not _vcfLine Is Nothing AndAlso _vcfLine.StartsWith("ORG:") Then
+                                    SB.Append(_vcfLine.Substring(4))
                                     SB.Append(Environment.NewLine)
                                 End If
 
-                            Loop While Not _prodid Is Nothing
+                            Loop While Not _vcfLine Is Nothing
 
                         End If
 

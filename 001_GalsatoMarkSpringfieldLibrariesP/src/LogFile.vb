@@ -16,19 +16,19 @@ Public Class LogFile
     ''' </summary>
     Public Shared Sub WriteLog(ByVal Location As String, ByVal LogText As String, ByVal IsError As Boolean, ByVal DisplayMessageBox As Boolean)
 
-        Dim AppPath As String = Application.UserAppDataPath + "\" + Application.ProductName + ".log"
+        Dim LogPath As String = Application.UserAppDataPath + "\" + Application.ProductName + ".log"
         Dim Log As StreamWriter = Nothing
 
-        If File.Exists(AppPath) Then
+        If File.Exists(LogPath) Then
             Try
-                Dim fi As New System.IO.FileInfo(AppPath)
+                Dim fi As New System.IO.FileInfo(LogPath)
                 ' Past 50000 bytes the log is renamed to the "_old" file, replacing any earlier
                 ' one, so at most two log files exist. If the rename fails the current log keeps
                 ' growing.
                 If fi.Length > 50000 Then
-                    Dim oldAppPath As String = Application.UserAppDataPath + "\" + Application.ProductName + "_old.log"
-                    If File.Exists(oldAppPath) Then File.Delete(oldAppPath)
-                    File.Move(AppPath, oldAppPath)
+                    Dim oldLogPath As String = Application.UserAppDataPath + "\" + Application.ProductName + "_old.log"
+                    If File.Exists(oldLogPath) Then File.Delete(oldLogPath)
+                    File.Move(LogPath, oldLogPath)
                 End If
             Catch
             End Try
@@ -52,7 +52,7 @@ Public Class LogFile
 
             ' Append mode creates the file if it is missing, including just after a rotation.
             ' Opened here, so a log that is locked or denied is passed over like a failed write.
-            Log = New StreamWriter(AppPath, True)
+            Log = New StreamWriter(LogPath, True)
 
             ' A blank line separates each entry from the one before it.
             Log.WriteLine()

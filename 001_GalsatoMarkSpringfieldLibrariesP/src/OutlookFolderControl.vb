@@ -140,13 +140,13 @@ Public Class OutlookFolderControl
     End Sub
 
     Public Sub GetParentFolders()
-        Dim depFolders As Outlook.Folders
+        Dim storeFolders As Outlook.Folders
         With OutlookNS
-            depFolders = .Folders
+            storeFolders = .Folders
         End With
         trvFolders.Nodes.Clear()
         Dim folder As Outlook.MAPIFolder
-        For Each folder In depFolders
+        For Each folder In storeFolders
             Try
                 ' Top-level stores without subfolders are left out, and a store that throws is
                 ' skipped.

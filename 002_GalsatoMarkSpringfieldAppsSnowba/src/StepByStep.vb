@@ -117,8 +117,6 @@ End Sub
                 Try
                     Dim keepGoing As Boolean = True
 
-                    FindiTunes()
-
                     iTunesInstalled = (FindiTunes().Length > 0)
                     ' Answering Yes goes on without iTunes. iTunesInstalled being False then keeps
                     ' step 4 from offering the import.
@@ -239,7 +237,7 @@ End Sub
                 'This is the ipod selection step // setp #8
 
                 'First, get rid of the older selection in the lblStep8
-                Dim currentiPodName As String = CType(cboiPod.Text, String)
+                Dim currentiPodName As String = cboiPod.Text
                 Dim i As Int32 = lblStep8.Text.IndexOf("(")
                 If i > -1 Then
                     lblStep8.Text = lblStep8.Text.Substring(0, i - 1).Trim
@@ -395,7 +393,7 @@ End Sub
     Private Sub SetupiPodList()
 
         Dim iPodsFound As ArrayList
-        Dim ipodAsTrack As SharePodLib.IPod
+        Dim connectediPod As SharePodLib.IPod
         Dim ipodList As List(Of SharePodLib.IPod)
 
         Try
@@ -403,12 +401,12 @@ End Sub
             Dim Dummy As Int32 = SharePodLib.SharePodLib.RegisteredFileSystems.Count
             ipodList = SharePodLib.IPod.GetAllConnectedIPods(SharePodLib.IPodLoadAction.DoNotLoadInitially)
 
-            For Each ipodAsTrack In ipodList
+            For Each connectediPod In ipodList
 
-                Dim deviceDb As PluginLibrary.iTunesDB = New PluginLibrary.iTunesDB(ipodAsTrack)
+                Dim deviceDb As PluginLibrary.iTunesDB = New PluginLibrary.iTunesDB(connectediPod)
                 Dim iPodName As String
                 iPodName = deviceDb.GetiPodName()
-                iPodsFound.Add(New AddValue(iPodName, ipodAsTrack))
+                iPodsFound.Add(New AddValue(iPodName, connectediPod))
             Next
 
             cboiPod.DataSource = iPodsFound
@@ -668,15 +666,15 @@ End Sub
                                                             foundiTunesPlaylist = iTunesInstance.CreatePlaylist(iTPlaylistName)
                                                         End If
 
-                                                        Dim iTunesSource As IITOperationStatus = _
+                                                        Dim addStatus As IITOperationStatus = _
                                                         foundiTunesPlaylist.AddFile(CopyTo)
-                                                        If iTunesSource Is Nothing Then
+                                                        If addStatus Is Nothing Then
                                                             ' This means the track has already been added to the library or whatever, so it does not have any data created about it (I think)
-                                                            iTunesSource = iTunesInstance.LibraryPlaylist.AddFile(CopyTo)
+                                                            addStatus = iTunesInstance.LibraryPlaylist.AddFile(CopyTo)
                                                         End If
 
 
-                                                        If Not iTunesSource Is Nothing Then
+                                                        If Not addStatus Is Nothing Then
 
                                                             ' we need to add in a sleep time here, otherwise the iTunes object is returned before it can actually be updated and then
                                                             ' we are locked out of changing any of the ID3 tags as iTunes is busy updating iotself.
@@ -684,16 +682,16 @@ End Sub
                                                                 ' This wait has no time limit; it ends only when
                                                                 ' iTunes reports that the add has finished.
                                                                 Application.DoEvents()
-                                                            Loop While iTunesSource.InProgress
+                                                            Loop While addStatus.InProgress
 
-                                                            If Not iTunesSource.Tracks Is Nothing Then
+                                                            If Not addStatus.Tracks Is Nothing Then
 
-                                                                Dim TrackNumber As Int32
+                                                                Dim VolumeAdjustment As Int32
                                                                 Dim thisiTrackFileOrCDTrack As IITFileOrCDTrack
 
                                                                 ' now that we have the new track, get it's info filled out. Once again, a couple of For/Next
                                                                 ' for a single track. Shoot me now.....
-                                                                For Each thisiTrackFileOrCDTrack In iTunesSource.Tracks
+                                                                For Each thisiTrackFileOrCDTrack In addStatus.Tracks
                                                                     ' A Convert failure in any argument below skips the
                                                                     ' remaining fields of this track. SetTrackData
                                                                     ' handles its own errors per field.
@@ -701,12 +699,12 @@ End Sub
 
                                                                         ' iTunes volume adjust range is 0 to 255 but the variable in this app is 100 range, therefore we need to 
                                                                         ' change it from 100 based value to a 255 based value by dividing by 2.55 (255/100)
-                                                                        TrackNumber = Convert.ToInt32(dr("volumeadjustment"))
+                                                                        VolumeAdjustment = Convert.ToInt32(dr("volumeadjustment"))
 
-                                                                        If Not TrackNumber = 0 Then
+                                                                        If Not VolumeAdjustment = 0 Then
                                                                             'This is new. I guess in the old version of iTunes (4.6 or earlier, but not positive). it defaulted to "0" when it 
                                                                             'wasn't in the data file, but in 4.7, it sets it to "205" when it is not in the data file
-                                                                            TrackNumber = TrackNumber / (255 / 100)
+                                                                            VolumeAdjustment = VolumeAdjustment / (255 / 100)
                                                                         End If
 
                                                                         ' Playcounts do not import. I am leaving the code in here just in case they change this at some point in time
@@ -723,7 +721,7 @@ End Sub
                                                                         SetTrackData(thisiTrackFileOrCDTrack, 9, dr("title").ToString) ' title
                                                                         SetTrackData(thisiTrackFileOrCDTrack, 10, Convert.ToInt32(dr("totaltracks"))) ' totaltracks
                                                                         SetTrackData(thisiTrackFileOrCDTrack, 11, Convert.ToInt32(dr("track"))) ' Track
-                                                                        SetTrackData(thisiTrackFileOrCDTrack, 12, TrackNumber) ' volumeadjustment
+                                                                        SetTrackData(thisiTrackFileOrCDTrack, 12, VolumeAdjustment) ' volumeadjustment
 
                                                                         ' Below is a tough one. iPod stores in milliseconds, iTunes in seconds
                                                                         ' therefore, to get iTunes to get it right, have to convert it to seconds
@@ -857,9 +855,9 @@ End Sub
         ' TrackItem picks the field in the order CopySongs passes them: 1 rating through 22
         ' grouping. Other numbers set nothing.
         Dim trackDataNotSet As Boolean
-        Dim RetryLimited As DateTime
+        Dim RetryStarted As DateTime
         Dim DeltaTime As Double
-        RetryLimited = DateTime.Now
+        RetryStarted = DateTime.Now
         Do
             trackDataNotSet = False
             Try
@@ -921,8 +919,7 @@ End Sub
                 ' log  whatever this odd exception is
                 LogFile.WriteDebugLog("Error on setting track item # " & TrackItem.ToString & " ERROR: " & ex.ToString)
             End Try
-            Dim ComTime As System.TimeSpan = DateTime.Now - RetryLimited
-            DeltaTime = ComTime.TotalSeconds
+            DeltaTime = (DateTime.Now - RetryStarted).TotalSeconds
         Loop While (trackDataNotSet And DeltaTime < 2)
 
     End Sub
@@ -1077,8 +1074,6 @@ End Sub
 
             ' Open iTunes 
             Dim iTunes As New iTunesApp
-            Dim iTLibPlaylist As IITLibraryPlaylist = iTunes.LibraryPlaylist
-            Dim iTLibPlaylists As IITPlaylistCollection = iTunes.LibrarySource.Playlists
 
 
             LogFile.WriteDebugLog("after playlist dim")
@@ -1217,8 +1212,6 @@ End Sub
                         CType(thisiTunesPlaylist.Kind, ITPlaylistKind) = ITPlaylistKind.ITPlaylistKindUser Then
 
                             LogFile.WriteDebugLog("found playlist - " & thisiTunesPlaylist.Name)
-                            Dim x As IITUserPlaylist = CObj(thisiTunesPlaylist).parent
-                            LogFile.WriteDebugLog("afer dim of x")
 
                             If ParentiTunesPlaylist Is Nothing AndAlso _
                             CObj(thisiTunesPlaylist).Parent Is Nothing Then

@@ -26,8 +26,7 @@ Public Class AppMain
 
 
         ' Formatting and resource lookups always use en-US, whatever the Windows settings are.
-        Dim sCulture As String = "en-US"
-        Dim culture As New System.Globalization.CultureInfo(sCulture)
+        Dim culture As New System.Globalization.CultureInfo("en-US")
         System.Threading.Thread.CurrentThread.CurrentCulture = culture
         System.Threading.Thread.CurrentThread.CurrentUICulture = culture
 

@@ -139,6 +139,13 @@ Public Class OutlookFolderControl
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The saved rows for a folder's StoreID and EntryID pair.
+    ''' </summary>
+    Private Function SavedRows(ByVal Folder As Outlook.MAPIFolder) As DataRow()
+        Return checkedFolderDataSet.Tables(0).Select("storeid = '" & Folder.StoreID & "' AND entryid = '" & Folder.EntryID & "'")
+    End Function
+
     Public Sub GetParentFolders()
         Dim storeFolders As Outlook.Folders
         With OutlookNS
@@ -159,7 +166,7 @@ Public Class OutlookFolderControl
                     ' loads the real children.
                     newnode.Nodes.Add("dummy node")
                     ' Checked before the node joins the tree, so AfterCheck does not run for it.
-                    newnode.Checked = checkedFolderDataSet.Tables(0).Select("storeid = '" & folder.StoreID & "' AND entryid = '" & folder.EntryID & "'").GetLength(0) > 0
+                    newnode.Checked = SavedRows(folder).GetLength(0) > 0
                     trvFolders.Nodes.Add(newnode)
                 End If
             Catch
@@ -182,7 +189,7 @@ Public Class OutlookFolderControl
                 WriteDebugLog("thisfolderid = " & thisfolderid)
                 ' A folder is identified by its StoreID and EntryID pair; the same pair is the
                 ' row key in the data set.
-                Dim dra() As DataRow = checkedFolderDataSet.Tables(0).Select("storeid = '" & f.StoreID & "' AND entryid = '" & f.EntryID & "'")
+                Dim dra() As DataRow = SavedRows(f)
                 WriteDebugLog("just dimmed dra")
                 Dim found As Boolean = dra.GetLength(0) > 0
                 WriteDebugLog("found=" & found.ToString)
@@ -278,7 +285,7 @@ Public Class OutlookFolderControl
                         WriteDebugLog("about to add node")
                         e.Node.Nodes.Add(newnode)
                         WriteDebugLog("ab out to select recs")
-                        Dim dra() As DataRow = checkedFolderDataSet.Tables(0).Select("storeid = '" & f2.StoreID & "' AND entryid = '" & f2.EntryID & "'")
+                        Dim dra() As DataRow = SavedRows(f2)
                         Dim checkednode As Boolean = dra.GetLength(0) > 0
                         WriteDebugLog("checkednode = " & checkednode.ToString)
                         If newnode.Checked <> checkednode Then
